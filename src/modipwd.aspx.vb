@@ -23,7 +23,7 @@ Public Class modipwd_aspx
         'Put user code to initialize the page here
         If InitAdmin(True) = False Then Exit Sub
         sPosition &= "修改用户名及密码"
-        Header()
+        mPublic.Header()
         Content()
         Footer()
     End Sub

@@ -41,7 +41,7 @@ Partial Class style_aspx
             ShowStylePreview()
             Response.End()
         Else
-            Call Header()
+            Call mPublic.Header()
             ShowPosition()
             Content()
             Call Footer()
@@ -202,5 +202,142 @@ Partial Class style_aspx
             End If
         Next
     End Function
+
+    ' The stored record of the style held in the fields: each value at the position InitStyle
+    ' reads it from, joined by "|||"; positions 21 and 105 to 119 stay empty.
+    Private Function GetStyleDataString()
+        Dim a(120) As String
+        a(0) = sStyleName
+        a(1) = sFixWidth
+        a(2) = sSkin
+        a(3) = sStyleUploadDir
+        a(4) = sStyleWidth
+        a(5) = sStyleHeight
+        a(6) = sStyleFileExt
+        a(7) = sStyleFlashExt
+        a(8) = sStyleImageExt
+        a(9) = sStyleMediaExt
+        a(10) = sStyleRemoteExt
+        a(11) = sStyleFileSize
+        a(12) = sStyleFlashSize
+        a(13) = sStyleImageSize
+        a(14) = sStyleMediaSize
+        a(15) = sStyleRemoteSize
+        a(16) = sStyleStateFlag
+        a(17) = sStyleDetectFromWord
+        a(18) = sStyleInitMode
+        a(19) = sStyleBaseUrl
+        a(20) = sStyleUploadObject
+        a(22) = sStyleBaseHref
+        a(23) = sStyleContentPath
+        a(24) = sStyleAutoRemote
+        a(25) = sStyleShowBorder
+        a(26) = sStyleMemo
+        a(27) = sAutoDetectLanguage
+        a(28) = sDefaultLanguage
+        a(29) = sSLTFlag
+        a(30) = sSLTMinSize
+        a(31) = sSLTOkSize
+        a(32) = sSYWZFlag
+        a(33) = sSYText
+        a(34) = sSYFontColor
+        a(35) = sSYFontSize
+        a(36) = sSYFontName
+        a(37) = sSYPicPath
+        a(38) = sSLTSYObject
+        a(39) = sSLTSYExt
+        a(40) = sSYWZMinWidth
+        a(41) = sSYShadowColor
+        a(42) = sSYShadowOffset
+        a(43) = sStyleAllowBrowse
+        a(44) = sStyleLocalExt
+        a(45) = sStyleLocalSize
+        a(46) = sSYWZMinHeight
+        a(47) = sSYWZPosition
+        a(48) = sSYWZTextWidth
+        a(49) = sSYWZTextHeight
+        a(50) = sSYWZPaddingH
+        a(51) = sSYWZPaddingV
+        a(52) = sSYTPFlag
+        a(53) = sSYTPMinWidth
+        a(54) = sSYTPMinHeight
+        a(55) = sSYTPPosition
+        a(56) = sSYTPPaddingH
+        a(57) = sSYTPPaddingV
+        a(58) = sSYTPImageWidth
+        a(59) = sSYTPImageHeight
+        a(60) = sSYTPOpacity
+        a(61) = sAdvApiFlag
+        a(62) = sSBCode
+        a(63) = sSBEdit
+        a(64) = sSBText
+        a(65) = sSBView
+        a(66) = sEnterMode
+        a(67) = sAreaCssMode
+        a(68) = sFileNameMode
+        a(69) = sSLTMode
+        a(70) = sEncryptKey
+        a(71) = sStyleAutoDir
+        a(72) = sPaginationMode
+        a(73) = sPaginationKey
+        a(74) = sPaginationAutoFlag
+        a(75) = sPaginationAutoNum
+        a(76) = sSBSize
+        a(77) = sSLTCheckFlag
+        a(78) = sSpaceSize
+        a(79) = sMFUMode
+        a(80) = sMFUBlockSize
+        a(81) = sMFUEnable
+        a(82) = sCodeFormat
+        a(83) = sTB2Flag
+        a(84) = sTB2Mode
+        a(85) = sTB2Max
+        a(86) = sShowBlock
+        a(87) = sFileNameSameFix
+        a(88) = sAutoDirOrderFlag
+        a(89) = sAutoTypeDirImage
+        a(90) = sAutoTypeDirFlash
+        a(91) = sAutoTypeDirMedia
+        a(92) = sAutoTypeDirAttach
+        a(93) = sAutoTypeDirRemote
+        a(94) = sAutoTypeDirLocal
+        a(95) = sWordImportInitMode
+        a(96) = sQuickFormatInitFontName
+        a(97) = sQuickFormatInitFontSize
+        a(98) = sUIMinHeight
+        a(99) = sSYValidNormal
+        a(100) = sSYValidLocal
+        a(101) = sSYValidRemote
+        a(102) = sAutoDoneWordPaste
+        a(103) = sAutoDoneExcelPaste
+        a(104) = sAutoDoneQuickFormat
+        a(120) = sFSUploadToFileService
+        GetStyleDataString = Join(a, "|||")
+    End Function
+
+    ' An emptied entry is dropped by WriteConfig together with its toolbars, and the styles after
+    ' it are renumbered; the list is then reloaded, since aStyle still holds the emptied entry.
+    Private Sub DoStyleDel()
+        aStyle(nStyleID) = ""
+        Call WriteConfig()
+        GoUrl("?")
+    End Sub
+
+    ' The snippet a user's page pastes in to use this style, shown escaped.
+    Private Sub ShowStyleCode()
+        Dim s
+        s = "<input type=hidden name=content1 value="""">" & vbCrLf _
+            & "<iframe id=eWebEditor1 src=""../editor.htm?id=content1&style=" & sStyleName & """ frameborder=0 scrolling=no width=""" & sStyleWidth & """ height=""" & sStyleHeight & """></iframe>"
+        ShowMessage("<b class=blue>样式（" & outHTML(sStyleName) & "）的调用代码：</b>")
+        Response.Write("<table border=0 cellspacing=1 align=center class=form><tr><td><textarea rows=6 cols=100 readonly>" & inHTML(s) & "</textarea></td></tr></table><br>")
+    End Sub
+
+    ' The same snippet live, on a bare page, so the browser shows the editor at the style's size.
+    Private Sub ShowStylePreview()
+        Response.Write("<html><head><meta http-equiv='Content-Type' content='text/html; charset=utf-8'><title>" & outHTML(sStyleName) & "</title></head><body>")
+        Response.Write("<input type=hidden name=content1 value="""">" & vbCrLf _
+            & "<iframe id=eWebEditor1 src=""../editor.htm?id=content1&style=" & sStyleName & """ frameborder=0 scrolling=no width=""" & sStyleWidth & """ height=""" & sStyleHeight & """></iframe>")
+        Response.Write("</body></html>")
+    End Sub
 
 End Class
