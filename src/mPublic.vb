@@ -304,11 +304,11 @@ Module mPublic
         ' The field count is taken from the first style only, and every style is padded from that
         ' count.
         v_MaxLen = UBound(Split(aStyle(1), "|||"))
-        v_MaxIndex = 104
+        v_MaxIndex = 120
 
-        ' Padding only runs when the first style's last index is 66 to 103. After padding it is
-        ' 104, so a later call leaves the file alone. Example: last index 70 appends fields 71 to
-        ' 104, 34 in all.
+        ' Padding only runs when the first style's last index is 66 to 119. After padding it is
+        ' 120, so a later call leaves the file alone. Example: last index 70 appends fields 71 to
+        ' 120, 50 in all; a style padded to 104 earlier gets 105 to 120.
         If v_MaxLen < 66 OR v_MaxLen >= v_MaxIndex Then Exit Sub 
         For i = 1 To UBound(aStyle)
             v_Temp = ""
@@ -379,6 +379,10 @@ Module mPublic
                     v_Temp = v_Temp & "1"
                 Case 100, 101, 102, 103, 104
                     v_Temp = v_Temp & ""
+                Case 105 To 119
+                    v_Temp = v_Temp & ""
+                Case 120
+                    v_Temp = v_Temp & "0"
                 End Select
             Next
             aStyle(i) = aStyle(i) & v_Temp
