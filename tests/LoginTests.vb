@@ -1,0 +1,30 @@
+<Collection("site")>
+Public Class LoginTests
+    Private ReadOnly Site As Site
+
+    Public Sub New(ByVal site As Site)
+        Me.Site = site
+        site.ResetConfig()
+    End Sub
+
+    <Fact>
+    Public Sub APageOpenedWithoutLoggingInSendsTheBrowserToLogin()
+        Dim client = Site.NewClient()
+        Assert.Equal("<script language=javascript>top.location.href='login.aspx';</script>", Site.GetPage(client, "style.aspx?action=styleset&id=1"))
+        Assert.Contains("top.location.href='login.aspx'", Site.GetPage(client, "modipwd.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub LoggingInTakesTheRightPasswordAndRefusesAWrongOne()
+        Dim client = Site.NewClient()
+        Dim welcome = Site.Post(client, "login.aspx?action=login", New Dictionary(Of String, String) From {{"usr", "admin"}, {"pwd", "admin"}})
+        Assert.Contains("<a href='style.aspx'>", welcome)
+        Assert.Contains("<a href='modipwd.aspx'>", welcome)
+        Assert.Contains("standard", Site.GetPage(client, "style.aspx"))
+
+        Dim stranger = Site.NewClient()
+        Dim answer = Site.Post(stranger, "login.aspx?action=login", New Dictionary(Of String, String) From {{"usr", "admin"}, {"pwd", "wrong"}})
+        Assert.Contains("alert('用户名或密码错误！", answer)
+        Assert.Contains("top.location.href='login.aspx'", Site.GetPage(stranger, "style.aspx"))
+    End Sub
+End Class
