@@ -1,10 +1,9 @@
 <Collection("site")>
 Public Class LoginTests
-    Private ReadOnly Site As Site
+    Inherits SiteTest
 
     Public Sub New(ByVal site As Site)
-        Me.Site = site
-        site.ResetConfig()
+        MyBase.New(site)
     End Sub
 
     <Fact>

@@ -1,10 +1,9 @@
 <Collection("site")>
 Public Class PasswordTests
-    Private ReadOnly Site As Site
+    Inherits SiteTest
 
     Public Sub New(ByVal site As Site)
-        Me.Site = site
-        site.ResetConfig()
+        MyBase.New(site)
     End Sub
 
     Private Function Change(ByVal client As HttpClient, ByVal user As String, ByVal pwd1 As String, ByVal pwd2 As String) As String

@@ -6,6 +6,16 @@ Public Class SiteCollection
     Implements ICollectionFixture(Of Site)
 End Class
 
+' Each test starts from the shipped config file.
+Public MustInherit Class SiteTest
+    Protected ReadOnly Site As Site
+
+    Protected Sub New(ByVal site As Site)
+        Me.Site = site
+        site.ResetConfig()
+    End Sub
+End Class
+
 Public Class Site
     Implements IDisposable
 
@@ -20,6 +30,8 @@ Public Class Site
             Repo = Path.GetDirectoryName(Repo.TrimEnd("/"c))
         Loop
         Root = Directory.CreateTempSubdirectory("ewebeditor-site").FullName
+        ' nginx's workers, which serve the plain files, run as another user.
+        File.SetUnixFileMode(Root, CType(&O755, UnixFileMode))
         For Each folder In {"src", "aspx", "stubs"}
             CopyFolder(Path.Combine(Repo, folder), Path.Combine(Root, folder))
         Next
@@ -51,7 +63,7 @@ Public Class Site
         Next
     End Sub
 
-    Private Shared Function FreePort() As Integer
+    Public Shared Function FreePort() As Integer
         Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         FreePort = CType(listener.LocalEndpoint, IPEndPoint).Port

@@ -1,11 +1,10 @@
 <Collection("site")>
 Public Class StyleTests
-    Private ReadOnly Site As Site
+    Inherits SiteTest
     Private ReadOnly Client As HttpClient
 
     Public Sub New(ByVal site As Site)
-        Me.Site = site
-        site.ResetConfig()
+        MyBase.New(site)
         Client = site.LoggedIn()
     End Sub
 

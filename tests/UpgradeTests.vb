@@ -1,9 +1,9 @@
 <Collection("site")>
 Public Class UpgradeTests
-    Private ReadOnly Site As Site
+    Inherits SiteTest
 
     Public Sub New(ByVal site As Site)
-        Me.Site = site
+        MyBase.New(site)
     End Sub
 
     ' A config whose style ends at the given field, as an older version wrote it.
