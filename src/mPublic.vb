@@ -264,8 +264,8 @@ Module mPublic
         Dim Regex_Result As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(s_Config, Regex_Expression, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
         ' Results start at index 1 and slot 0 stays empty, which keeps positions equal to the
-        ' style numbers used by toolbar entries.
-        Dim a_Value(), i
+        ' style numbers used by toolbar entries; with no match the array holds slot 0 alone.
+        Dim a_Value(0), i
         Dim Regex_Match As System.Text.RegularExpressions.Match
         i = 0
         For Each Regex_Match In Regex_Result

@@ -42,6 +42,9 @@ Public Class ToolbarTests
         Add("C", "6")
         Assert.Contains("删除操作成功", Site.GetPage(Client, "style.aspx?id=1&action=toolbardel&delid=1"))
         Assert.Equal({"C:6"}, Names())
+        Site.GetPage(Client, "style.aspx?id=1&action=toolbardel&delid=1")
+        Assert.Empty(Names())
+        Assert.Contains("value='新增工具栏'", Site.GetPage(Client, "style.aspx?action=toolbar&id=1"))
     End Sub
 
     <Fact>
