@@ -8,18 +8,18 @@ Public Class LoginTests
 
     <Fact>
     Public Sub APageOpenedWithoutLoggingInSendsTheBrowserToLogin()
-        Dim client = Site.NewClient()
-        Assert.Equal("<script language=javascript>top.location.href='login.aspx';</script>", Site.GetPage(client, "style.aspx?action=styleset&id=1"))
-        Assert.Contains("top.location.href='login.aspx'", Site.GetPage(client, "modipwd.aspx"))
+        Dim visitor = Site.NewClient()
+        Assert.Equal("<script language=javascript>top.location.href='login.aspx';</script>", Site.GetPage(visitor, "style.aspx?action=styleset&id=1"))
+        Assert.Contains("top.location.href='login.aspx'", Site.GetPage(visitor, "modipwd.aspx"))
     End Sub
 
     <Fact>
     Public Sub LoggingInTakesTheRightPasswordAndRefusesAWrongOne()
-        Dim client = Site.NewClient()
-        Dim welcome = Site.Post(client, "login.aspx?action=login", New Dictionary(Of String, String) From {{"usr", "admin"}, {"pwd", "admin"}})
+        Dim visitor = Site.NewClient()
+        Dim welcome = Site.Post(visitor, "login.aspx?action=login", New Dictionary(Of String, String) From {{"usr", "admin"}, {"pwd", "admin"}})
         Assert.Contains("<a href='style.aspx'>", welcome)
         Assert.Contains("<a href='modipwd.aspx'>", welcome)
-        Assert.Contains("standard", Site.GetPage(client, "style.aspx"))
+        Assert.Contains("standard", Site.GetPage(visitor, "style.aspx"))
 
         Dim stranger = Site.NewClient()
         Dim answer = Site.Post(stranger, "login.aspx?action=login", New Dictionary(Of String, String) From {{"usr", "admin"}, {"pwd", "wrong"}})

@@ -6,13 +6,15 @@ Public Class SiteCollection
     Implements ICollectionFixture(Of Site)
 End Class
 
-' Each test starts from the shipped config file.
+' Each test starts from the shipped config file, with a client logged in as admin.
 Public MustInherit Class SiteTest
     Protected ReadOnly Site As Site
+    Protected ReadOnly Client As HttpClient
 
     Protected Sub New(ByVal site As Site)
         Me.Site = site
         site.ResetConfig()
+        Client = site.LoggedIn()
     End Sub
 End Class
 

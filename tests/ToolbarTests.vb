@@ -1,11 +1,9 @@
 <Collection("site")>
 Public Class ToolbarTests
     Inherits SiteTest
-    Private ReadOnly Client As HttpClient
 
     Public Sub New(ByVal site As Site)
         MyBase.New(site)
-        Client = site.LoggedIn()
     End Sub
 
     Private Function Names() As String()
