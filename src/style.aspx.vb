@@ -323,20 +323,23 @@ Partial Class style_aspx
         GoUrl("?")
     End Sub
 
-    ' The snippet a user's page pastes in to use this style, shown escaped.
-    Private Sub ShowStyleCode()
-        Dim s
-        s = "<input type=hidden name=content1 value="""">" & vbCrLf _
+    ' The snippet a user's page pastes in to use this style: a hidden field for the content and
+    ' the editor page at the style's best width and height.
+    Private Function GetStyleCode()
+        GetStyleCode = "<input type=hidden name=content1 value="""">" & vbCrLf _
             & "<iframe id=eWebEditor1 src=""../editor.htm?id=content1&style=" & sStyleName & """ frameborder=0 scrolling=no width=""" & sStyleWidth & """ height=""" & sStyleHeight & """></iframe>"
+    End Function
+
+    ' The snippet, shown escaped.
+    Private Sub ShowStyleCode()
         ShowMessage("<b class=blue>样式（" & outHTML(sStyleName) & "）的调用代码：</b>")
-        Response.Write("<table border=0 cellspacing=1 align=center class=form><tr><td><textarea rows=6 cols=100 readonly>" & inHTML(s) & "</textarea></td></tr></table><br>")
+        Response.Write("<table border=0 cellspacing=1 align=center class=form><tr><td><textarea rows=6 cols=100 readonly>" & inHTML(GetStyleCode()) & "</textarea></td></tr></table><br>")
     End Sub
 
     ' The same snippet live, on a bare page, so the browser shows the editor at the style's size.
     Private Sub ShowStylePreview()
         Response.Write("<html><head><meta http-equiv='Content-Type' content='text/html; charset=utf-8'><title>" & outHTML(sStyleName) & "</title></head><body>")
-        Response.Write("<input type=hidden name=content1 value="""">" & vbCrLf _
-            & "<iframe id=eWebEditor1 src=""../editor.htm?id=content1&style=" & sStyleName & """ frameborder=0 scrolling=no width=""" & sStyleWidth & """ height=""" & sStyleHeight & """></iframe>")
+        Response.Write(GetStyleCode())
         Response.Write("</body></html>")
     End Sub
 
