@@ -1,7 +1,9 @@
 Module mPublic
 
-    Dim Server,Session,Application,Request,Response
-    Public sAction,sPosition,aStyle,aToolbar,sUsername,sPassword
+    ' A request runs on one worker thread and others run beside it, so each thread keeps its own
+    ' request objects and settings; InitAdmin sets them all again at the start of every request.
+    <ThreadStatic> Dim Server,Session,Application,Request,Response
+    <ThreadStatic> Public sAction,sPosition,aStyle,aToolbar,sUsername,sPassword
 
     Public Function InitAdmin(ByVal b_Logined As Boolean)
 
@@ -288,13 +290,13 @@ Module mPublic
         Return line
     End Function
 
+    ' A file that can't be written raises its error, so the page stops before it reports success.
     Public Sub WriteFile(ByVal s_FileName, ByVal s_Text)
-        On Error Resume Next
         Dim file
         file = Server.mappath(s_FileName)
-        Dim objWriter As System.IO.StreamWriter = System.IO.File.CreateText(file)
-        objWriter.Write(s_Text)
-        objWriter.Close()
+        Using objWriter As System.IO.StreamWriter = System.IO.File.CreateText(file)
+            objWriter.Write(s_Text)
+        End Using
     End Sub
 
     Public Sub CheckAndUpdateConfig()
@@ -302,7 +304,8 @@ Module mPublic
         Dim T1_Array, i, j, v_MaxIndex, v_MaxLen, v_Temp
 
         ' The field count is taken from the first style only, and every style is padded from that
-        ' count.
+        ' count. With no style left there is nothing to pad.
+        If UBound(aStyle) < 1 Then Exit Sub
         v_MaxLen = UBound(Split(aStyle(1), "|||"))
         v_MaxIndex = 120
 

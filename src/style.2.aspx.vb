@@ -141,8 +141,9 @@ Partial Public Class style_aspx
             sAutoDoneQuickFormat = ""
             sFSUploadToFileService = "0"
         Else
-            ' Only these free-text fields are encoded, and the encoded text is stored back into
-            ' the same fields. After this call they hold markup-escaped values, not the raw ones.
+            ' The fields written into double-quoted values are encoded, and the encoded text is
+            ' stored back into the same fields. After this call they hold markup-escaped values,
+            ' not the raw ones.
             sStyleName = inHTML(sStyleName)
             sFixWidth = inHTML(sFixWidth)
             sSkin = inHTML(sSkin)
@@ -155,6 +156,24 @@ Partial Public Class style_aspx
             sSYFontSize = inHTML(sSYFontSize)
             sSYFontName = inHTML(sSYFontName)
             sSYPicPath = inHTML(sSYPicPath)
+            sSLTSYExt = inHTML(sSLTSYExt)
+            sSYShadowColor = inHTML(sSYShadowColor)
+            sSYShadowOffset = inHTML(sSYShadowOffset)
+            sSYTPOpacity = inHTML(sSYTPOpacity)
+            sEncryptKey = inHTML(sEncryptKey)
+            sStyleAutoDir = inHTML(sStyleAutoDir)
+            sFileNameSameFix = inHTML(sFileNameSameFix)
+            sMFUBlockSize = inHTML(sMFUBlockSize)
+            sPaginationKey = inHTML(sPaginationKey)
+            sPaginationAutoNum = inHTML(sPaginationAutoNum)
+            sQuickFormatInitFontName = inHTML(sQuickFormatInitFontName)
+            sQuickFormatInitFontSize = inHTML(sQuickFormatInitFontSize)
+            sAutoTypeDirImage = inHTML(sAutoTypeDirImage)
+            sAutoTypeDirFlash = inHTML(sAutoTypeDirFlash)
+            sAutoTypeDirMedia = inHTML(sAutoTypeDirMedia)
+            sAutoTypeDirAttach = inHTML(sAutoTypeDirAttach)
+            sAutoTypeDirRemote = inHTML(sAutoTypeDirRemote)
+            sAutoTypeDirLocal = inHTML(sAutoTypeDirLocal)
             ' Edit mode posts to StyleSetSave with the current sStyleID, so the save targets the
             ' existing record.
             sTitle = "设置样式"
@@ -369,7 +388,7 @@ Partial Public Class style_aspx
         Response.Write("<tr><td>文字水印文字占位：</td><td>宽:<input type=text name=d_sywztextwidth size=4 class=input title='水印文字的占位宽度，由字数、字体大小等设置的效果确定，数字型' value='" & sSYWZTextWidth & "'>px&nbsp; 高:<input type=text name=d_sywztextheight size=4 class=input title='水印文字的占位高度，由字数、字体大小等设置的效果确定，数字型' value='" & sSYWZTextHeight & "'>px&nbsp; <input type=button value='检测宽高' onclick='doCheckWH(1)'></td><td></td><td></td></tr>")
         Response.Write("<tr><td>图片水印使用状态：</td><td>" & d_sytpflag & "</td><td>图片水印启用条件：</td><td>宽:<input type=text name=d_sytpminwidth size=4 class=input title='图形的宽度只有达到此最小宽度要求时才会生成水印，数字型' value='" & sSYTPMinWidth & "'>px&nbsp; 高:<input type=text name=d_sytpminheight size=4 class=input title='图形的高度只有达到此最小高度要求时才会生成水印，数字型' value='" & sSYTPMinHeight & "'>px</td></tr>")
         Response.Write("<tr><td>图片水印位置：</td><td>" & d_sytpposition & "</td><td>图片水印边距：</td><td>左右:<input type=text name=d_sytppaddingh size=4 class=input title='居左时作用为左边距，居右时作用为右边距，数字型' value='" & sSYTPPaddingH & "'>px&nbsp; 上下:<input type=text name=d_sytppaddingv size=4 class=input title='居上时作用为上边距，居下时作用为下边柜，数字型' value='" & sSYTPPaddingV & "'>px</td></tr>")
-        ' sSYPicPath is HTML-encoded in edit mode, while sSYTPOpacity is written as stored.
+        ' sSYPicPath and sSYTPOpacity are HTML-encoded in edit mode.
         Response.Write("<tr><td>图片水印图片路径：</td><td><input type=text name=d_sypicpath size=20 class=input title='当使用图片水印时图片的路径' value=""" & sSYPicPath & """></td><td>图片水印透明度：</td><td><input type=text name=d_sytpopacity size=20 class=input title='0至1间的数字，如0.5表示半透明' value=""" & sSYTPOpacity & """></td></tr>")
         Response.Write("<tr><td>图片水印图片占位：</td><td>宽:<input type=text name=d_sytpimagewidth size=4 class=input title='水印图片的宽度，数字型' value='" & sSYTPImageWidth & "'>px&nbsp; 高:<input type=text name=d_sytpimageheight size=4 class=input title='水印图片的高度，数字型' value='" & sSYTPImageHeight & "'>px&nbsp; <input type=button value='检测宽高' onclick='doCheckWH(2)'></td><td></td><td></td></tr>")
         ' The span id tdPreview names the area used by the 检测宽高 buttons, so it must keep this id.

@@ -20,8 +20,8 @@ Partial Class style_aspx
             ' CLng rounds fractions to the nearest even number, so "2.5" selects style 2 and "3.5"
             ' selects style 4.
             nStyleID = CLng(sStyleID)
-            ' An id above the last stored style goes to the error message.
-            If nStyleID <= UBound(aStyle) Then
+            ' An id below 1 or above the last stored style goes to the error message.
+            If nStyleID >= 1 And nStyleID <= UBound(aStyle) Then
                 ' Each style is one string with its fields joined by "|||". Fields are read by
                 ' position, so the stored order must match these indexes. For example, "A|||1"
                 ' gives aTemp(0) = "A" and aTemp(1) = "1".

@@ -100,8 +100,8 @@ Partial Class style_aspx
                 sToolBarName = Trim(Request("d_name" & i))
                 sToolBarOrder = Trim(Request("d_order" & i))
                 If sToolBarName = "" Or Not IsNumeric(sToolBarOrder) Then ' 过滤无效的更新值
-                    a(0) = ""
-                    sToolBarName = ""
+                    sToolBarName = a(2)
+                    sToolBarOrder = a(3)
                 End If
                 aToolbar(i) = a(0) & "|||" & a(1) & "|||" & sToolBarName & "|||" & sToolBarOrder
             End If
@@ -115,7 +115,7 @@ Partial Class style_aspx
     Private Sub DoToolBarDel()
         Dim sToolBarID
         sToolBarID = Trim(Request("delid"))
-        If IsNumeric(sToolBarID) Then
+        If IsNumeric(sToolBarID) AndAlso CLng(sToolBarID) >= 1 AndAlso CLng(sToolBarID) <= UBound(aToolbar) Then
             aToolbar(CLng(sToolBarID)) = ""
             WriteConfig()
             Response.Write("<script language=javascript>alert('工具栏（ID：" & sToolBarID & "）删除操作成功！');</s" & "cript>")

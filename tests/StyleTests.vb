@@ -11,9 +11,25 @@ Public Class StyleTests
     End Function
 
     <Fact>
-    Public Sub TheListShowsEachStyleWithItsSizeMemoAndActions()
+    Public Sub TheListShowsEachStyleWithItsSizeMemoAndActionsAlsoBesideOtherAdminsPages()
         Dim page = Site.GetPage(Client, "style.aspx")
         Assert.Contains("<tr align=center><td>standard</td><td>550</td><td>350</td><td align=left></td><td><a href='?action=stylepreview&id=1' target='_blank'>预览</a>|<a href='?action=code&id=1'>代码</a>|<a href='?action=styleset&id=1'>设置</a>|<a href='?action=toolbar&id=1'>工具栏</a>|<a href='?action=copy&id=1'>拷贝</a>|<a href='?action=styledel&id=1'", page)
+
+        ' Admins, each in a session of their own, load the list and the password page at the same
+        ' time, and each gets the whole page they asked for.
+        Dim password = Site.GetPage(Client, "modipwd.aspx")
+        Dim work = Enumerable.Range(0, 8).Select(
+            Async Function(n)
+                Dim admin = Site.LoggedIn()
+                For i = 1 To 25
+                    If n Mod 2 = 0 Then
+                        Assert.Equal(page, Await admin.GetStringAsync("style.aspx"))
+                    Else
+                        Assert.Equal(password, Await admin.GetStringAsync("modipwd.aspx"))
+                    End If
+                Next
+            End Function).ToArray()
+        Task.WaitAll(work)
     End Sub
 
     <Fact>
@@ -53,7 +69,7 @@ Public Class StyleTests
         fields("d_name") = "other"
         Assert.True(Refused(Site.Post(Client, "style.aspx?action=StyleSetSave&id=3", fields), "无效的样式ID号"))
         Assert.Equal("standard", Split(Site.Stored("Style")(0), "|||")(0))
-        For Each url In {"styleset&id=3", "styleset&id=x", "code&id=3", "toolbar&id=x", "stylepreview&id=3"}
+        For Each url In {"styleset&id=3", "styleset&id=-1", "styleset&id=x", "code&id=3", "toolbar&id=x", "stylepreview&id=3"}
             Assert.True(Refused(Site.GetPage(Client, "style.aspx?action=" & url), "无效的样式ID号"), url)
         Next
     End Sub
@@ -81,6 +97,16 @@ Public Class StyleTests
         Assert.Equal({"standard", "standard2"}, Site.Stored("Style").Select(Function(s) Split(s, "|||")(0)))
         Assert.Equal({"1", "1", "2", "2", "2"}, Site.Stored("Toolbar").Select(Function(s) Split(s, "|||")(0)))
         Assert.EndsWith("|||third|||3", Site.Stored("Toolbar")(4))
+
+        ' With every style deleted, the pages still open and a style can be added again.
+        Site.GetPage(Client, "style.aspx?action=styledel&id=2")
+        Site.GetPage(Client, "style.aspx?action=styledel&id=1")
+        Assert.Empty(Site.Stored("Style"))
+        Assert.Contains("以下为当前所有样式列表", Site.GetPage(Client, "style.aspx"))
+        Dim fields = Site.FormFields(Site.GetPage(Client, "style.aspx?action=styleadd"))
+        fields("d_name") = "again"
+        Assert.Contains("样式增加成功", Site.Post(Client, "style.aspx?action=StyleAddSave&id=", fields))
+        Assert.Equal("again", Split(Site.Stored("Style")(0), "|||")(0))
     End Sub
 
     <Fact>

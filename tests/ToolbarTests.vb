@@ -26,20 +26,35 @@ Public Class ToolbarTests
         Assert.Contains("工具栏名不能为空", Add(" ", "4"))
         Assert.Contains("排序号必须为数字", Add("fourth", "x"))
         Assert.Equal(3, Names().Length)
+
+        ' A config file that can't be written, not even by root, fails the add instead of
+        ' reporting it done.
+        Process.Start("chattr", {"+i", Site.ConfigPath}).WaitForExit()
+        Try
+            Dim answer = Client.PostAsync("style.aspx?id=1&action=toolbaradd", New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"d_name", "fifth"}, {"d_order", "5"}})).Result
+            Assert.Equal(HttpStatusCode.InternalServerError, answer.StatusCode)
+            Assert.DoesNotContain("增加操作成功", answer.Content.ReadAsStringAsync().Result)
+        Finally
+            Process.Start("chattr", {"-i", Site.ConfigPath}).WaitForExit()
+        End Try
+        Assert.Equal(3, Names().Length)
     End Sub
 
     <Fact>
-    Public Sub ToolbarsAreRenamedReorderedDroppedAndDeleted()
+    Public Sub ToolbarsAreRenamedReorderedKeptWhenInvalidAndDeleted()
         Site.Post(Client, "style.aspx?id=1&action=toolbarmodi", New Dictionary(Of String, String) From {{"d_name1", "A"}, {"d_order1", "5"}, {"d_name2", "B"}, {"d_order2", "1"}})
         Assert.Equal({"B:1", "A:5"}, Names())
         Assert.StartsWith("1|||Undo|", Site.Stored("Toolbar")(0))
 
-        Site.Post(Client, "style.aspx?id=1&action=toolbarmodi", New Dictionary(Of String, String) From {{"d_name1", ""}, {"d_order1", "1"}, {"d_name2", "A"}, {"d_order2", "5"}})
-        Assert.Equal({"A:5"}, Names())
+        Dim before = Site.Stored("Toolbar")
+        Site.Post(Client, "style.aspx?id=1&action=toolbarmodi", New Dictionary(Of String, String) From {{"d_name1", ""}, {"d_order1", "1"}, {"d_name2", "C"}, {"d_order2", "x"}})
+        Assert.Equal(before, Site.Stored("Toolbar"))
 
-        Add("C", "6")
         Assert.Contains("删除操作成功", Site.GetPage(Client, "style.aspx?id=1&action=toolbardel&delid=1"))
-        Assert.Equal({"C:6"}, Names())
+        Assert.Equal({"A:5"}, Names())
+        For Each id In {"-1", "2"}
+            Assert.DoesNotContain("删除操作成功", Site.GetPage(Client, "style.aspx?id=1&action=toolbardel&delid=" & id))
+        Next
         Site.GetPage(Client, "style.aspx?id=1&action=toolbardel&delid=1")
         Assert.Empty(Names())
         Assert.Contains("value='新增工具栏'", Site.GetPage(Client, "style.aspx?action=toolbar&id=1"))
