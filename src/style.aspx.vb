@@ -36,7 +36,7 @@ Partial Class style_aspx
         sPosition &= "样式管理"
         ' A preview writes only the styled editor and ends the response, so no header, navigation
         ' or footer is added.
-        If sACtion = "STYLEPREVIEW" Then
+        If sAction = "STYLEPREVIEW" Then
             If Not InitStyle() Then Exit Sub
             ShowStylePreview()
             Response.End()
@@ -151,15 +151,15 @@ Partial Class style_aspx
     End Sub
 
     Private Sub DoCopy()
-        Dim sNewStyleName, sTmpStyleName, a, b, i, nMaxToolBarID
-        sTmpStyleName = False
+        Dim sNewStyleName, bNameFree, a, b, i, nMaxToolBarID
+        bNameFree = False
         b = 0
         ' Append 1, 2, 3 and so on to the source name until StyleName2ID finds no match. If
         ' "standard1" exists, the copy becomes "standard2".
-        Do While sTmpStyleName = False
+        Do While bNameFree = False
             b = b + 1
             sNewStyleName = sStyleName & b
-            If StyleName2ID(sNewStyleName) = -1 Then sTmpStyleName = True
+            If StyleName2ID(sNewStyleName) = -1 Then bNameFree = True
         Loop
         a = UBound(aStyle) + 1
         ReDim Preserve aStyle(a)

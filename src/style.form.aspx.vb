@@ -244,10 +244,8 @@ Partial Public Class style_aspx
         ' Value 0 turns formatting off, and 1 to 8 give that many spaces of indent. The default
         ' "2" is two spaces.
         d_codeformat = InitSelect("d_codeformat", Split("关闭|启用:缩进1空格|启用:缩进2空格|启用:缩进3空格|启用:缩进4空格|启用:缩进5空格|启用:缩进6空格|启用:缩进7空格|启用:缩进8空格", "|"), Split("0|1|2|3|4|5|6|7|8", "|"), sCodeFormat, "", "")
-        Dim d_objectB
-        ' The variable is d_objectB, but the posted field is d_uploadobject. Only the string name
-        ' matters to the save side.
-        d_objectB = InitSelect("d_uploadobject", Split("ASP.net上传|ASPUpload上传组件|SA-FileUp上传组件|LyfUpload上传组件", "|"), Split("0|1|2|3", "|"), sStyleUploadObject, "", "")
+        Dim d_uploadobject
+        d_uploadobject = InitSelect("d_uploadobject", Split("ASP.net上传|ASPUpload上传组件|SA-FileUp上传组件|LyfUpload上传组件", "|"), Split("0|1|2|3", "|"), sStyleUploadObject, "", "")
         Dim d_detectfromword
         ' Values run "2|1|0" to match the label order: forced plain text is 2, advanced paste is
         ' 1, off is 0.
@@ -288,10 +286,8 @@ Partial Public Class style_aspx
         d_autodirorderflag = InitSelect("d_autodirorderflag", Split("文件类型目录/年月日目录/|年月日目录/文件类型目录/", "|"), Split("0|1", "|"), sAutoDirOrderFlag, "", "")
         Dim d_wordimportinitmode
         d_wordimportinitmode = InitSelect("d_wordimportinitmode", Split("选择优化模式|全部清除模式", "|"), Split("1|2", "|"), sWordImportInitMode, "", "")
-        Dim d_uploadtosileservice
-        ' The posted field name d_uploadtosileservice is the key the save side reads, so it must
-        ' be kept exactly as written.
-        d_uploadtosileservice = InitSelect("d_uploadtosileservice", Split("是,开启|否,关闭", "|"), Split("1|0", "|"), sFSUploadToFileService, "", "")
+        Dim d_uploadtofileservice
+        d_uploadtofileservice = InitSelect("d_uploadtofileservice", Split("是,开启|否,关闭", "|"), Split("1|0", "|"), sFSUploadToFileService, "", "")
 
         Response.Write("<table border=0 cellpadding=0 cellspacing=1 align=center class=form>")
         Response.Write("<form action='?action=" & sAction & "&id=" & sStyleID & "' method=post name=myform onsubmit='return checkStyleSetForm(this)'>")
@@ -327,7 +323,7 @@ Partial Public Class style_aspx
         Response.Write("<tr><td>备注说明：</td><td colspan=3><input type=text name=d_memo size=90 title='此样式的说明，更有利于调用' value=""" & sStyleMemo & """></td></tr>")
 
         Response.Write("<tr><td colspan=4><span class=red>&nbsp;&nbsp;&nbsp;上传相关设置（相关设置说明详见用户手册）：</span></td></tr>")
-        Response.Write("<tr><td>上传组件：</td><td>" & d_objectB & " <span class=red>*</span></td><td></td><td></td></tr>")
+        Response.Write("<tr><td>上传组件：</td><td>" & d_uploadobject & " <span class=red>*</span></td><td></td><td></td></tr>")
 
         ' The dropdown writes into d_autodir via this.form.d_autodir. Its first option is only a
         ' prompt, and the '' option disables date folders. The tokens {yyyy}, {mm} and {dd} may be
@@ -396,7 +392,7 @@ Partial Public Class style_aspx
 
         '文档服务器设置
         Response.Write("<tr><td colspan=4><span class=red>&nbsp;&nbsp;&nbsp;文档服务器设置：</span></td></tr>")
-        Response.Write("<tr><td>上传文件到文档服务器：</td><td>" & d_uploadtosileservice & " <span class=red>*</span></td><td></td><td></td></tr>")
+        Response.Write("<tr><td>上传文件到文档服务器：</td><td>" & d_uploadtofileservice & " <span class=red>*</span></td><td></td><td></td></tr>")
 
         ' Reset restores the values as rendered, that is, the defaults or the stored style, not
         ' empty fields.

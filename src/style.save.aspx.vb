@@ -142,7 +142,7 @@ Partial Class style_aspx
         sAutoDoneExcelPaste = Trim(Request.Item("d_autodoneexcelpaste"))
         sAutoDoneQuickFormat = Trim(Request.Item("d_autodonequickformat"))
 
-        sFSUploadToFileService = Trim(Request.Item("d_uploadtosileservice"))
+        sFSUploadToFileService = Trim(Request.Item("d_uploadtofileservice"))
     End Sub
 
     Private Function DoStyleAddSave() As Boolean
@@ -171,7 +171,7 @@ Partial Class style_aspx
 
         sStyleID = Trim(Request.Item("id"))
         If IsNumeric(sStyleID) Then
-            Dim aTmpStyleName, sTmpID
+            Dim sTmpID
 
             sTmpID = StyleName2ID(sStyleName)
             If CStr(sTmpID) <> sStyleID And sTmpID <> -1 Then '现在的名字换成了别的名字
@@ -182,8 +182,6 @@ Partial Class style_aspx
                 GoError("无效的样式ID号，请通过页面上的链接进行操作！")
                 Exit Function
             End If
-
-            aTmpStyleName = Split(aStyle(CLng(sStyleID)), "|||")(0)
 
             aStyle(CLng(sStyleID)) = GetStyleDataString()
         Else

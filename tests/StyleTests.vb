@@ -36,7 +36,7 @@ Public Class StyleTests
     Public Sub AnAddedStyleListsAndReadsBackAsPostedAndADuplicateNameIsRefused()
         Dim fields = Site.FormFields(Site.GetPage(Client, "style.aspx?action=styleadd"))
         Assert.Equal("550", fields("d_width"))
-        Assert.Equal("0", fields("d_uploadtosileservice"))
+        Assert.Equal("0", fields("d_uploadtofileservice"))
         fields("d_name") = "mine"
         fields("d_width") = "640"
         fields("d_memo") = "a & ""memo"""
