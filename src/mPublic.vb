@@ -18,7 +18,7 @@ Module mPublic
         If b_Logined Then
             ' Only pages called with b_Logined = True need a session user; the check runs before
             ' the configuration is read, so an unauthenticated request never loads it.
-            If (Session("eWebEditor_User")) = "" Then
+            If Session("eWebEditor_User") = "" Then
                 Response.Write("<script language=javascript>top.location.href='login.aspx';</script>")
                 ' Response.End stops the request here; the Return below only matters if that stop
                 ' is suppressed.
@@ -129,76 +129,74 @@ Module mPublic
     End Function
 
     Public Sub WriteConfig()
-        Dim Tmp, Temp, T1_Array, T2_Array, T3_Array, T4_Array, T1_String, T2_String, T3_String, T4_String, i, j, k, n
-        Temp = ""
+        Dim s_Toolbar, s_Config, a_ToolbarIDs, a_ToolbarOrders, a_Style, a_Toolbar, s_Styles, s_ToolbarOrders, s_ToolbarIDs, s_Toolbars, i, j, k
+        s_Config = ""
 
-        Temp = Temp & "<" & "%@ Page Language=""vb""%" & ">" & vbCrLf
-        Temp = Temp & "<" & "%" & vbCrLf
+        s_Config = s_Config & "<" & "%@ Page Language=""vb""%" & ">" & vbCrLf
+        s_Config = s_Config & "<" & "%" & vbCrLf
         ' Values are written as server-side comments in the form getConfigString reads back: a
         ' quote, the key, " = " and a double-quoted value.
-        Temp = Temp & "'Username = """ & sUsername & """" & vbCrLf
-        Temp = Temp & "'Password = """ & sPassword & """" & vbCrLf
-        Temp = Temp & vbCrLf
+        s_Config = s_Config & "'Username = """ & sUsername & """" & vbCrLf
+        s_Config = s_Config & "'Password = """ & sPassword & """" & vbCrLf
+        s_Config = s_Config & vbCrLf
 
         k = 0
-        T1_String = ""
-        n = 0
-        T4_String = ""
+        s_Styles = ""
+        s_Toolbars = ""
         ' Styles with an empty first field are dropped and the rest renumbered by k. If style 2 is
         ' dropped, style 3 is written as 2 and so are its toolbars.
         For i = 1 To UBound(aStyle)
             If aStyle(i) <> "" Then
-                T3_Array = Split(aStyle(i), "|||")
-                If Not T3_Array(0) = "" Then
+                a_Style = Split(aStyle(i), "|||")
+                If Not a_Style(0) = "" Then
                     k = k + 1
-                    T1_String = T1_String & "'Style = """ & aStyle(i) & """" & vbCrLf
-                    T2_String = ""
-                    T3_String = ""
+                    s_Styles = s_Styles & "'Style = """ & aStyle(i) & """" & vbCrLf
+                    s_ToolbarOrders = ""
+                    s_ToolbarIDs = ""
                     For j = 1 To UBound(aToolbar)
                         If Not aToolbar(j) = "" Then
-                            T4_Array = Split(aToolbar(j), "|||")
+                            a_Toolbar = Split(aToolbar(j), "|||")
                             ' A toolbar's first field holds the number of the style it belongs to.
-                            If T4_Array(0) = CStr(i) Then
-                                If Not T3_String = "" Then
-                                    T3_String = T3_String & "|"
-                                    T2_String = T2_String & "|"
+                            If a_Toolbar(0) = CStr(i) Then
+                                If Not s_ToolbarIDs = "" Then
+                                    s_ToolbarIDs = s_ToolbarIDs & "|"
+                                    s_ToolbarOrders = s_ToolbarOrders & "|"
                                 End If
-                                T3_String = T3_String & CStr(j)
+                                s_ToolbarIDs = s_ToolbarIDs & CStr(j)
                                 ' Field 3 is the toolbar's sort order; it is collected in step
                                 ' with the toolbar indexes so both lists stay aligned.
-                                T2_String = T2_String & T4_Array(3)
+                                s_ToolbarOrders = s_ToolbarOrders & a_Toolbar(3)
                             End If
                         End If
                     Next
-                    If Not T3_String = "" Then
-                        T1_Array = Split(T3_String, "|")
-                        T2_Array = Split(T2_String, "|")
-                        For j = 0 To UBound(T2_Array)
-                            T2_Array(j) = CLng(T2_Array(j))
-                            T1_Array(j) = CLng(T1_Array(j))
+                    If Not s_ToolbarIDs = "" Then
+                        a_ToolbarIDs = Split(s_ToolbarIDs, "|")
+                        a_ToolbarOrders = Split(s_ToolbarOrders, "|")
+                        For j = 0 To UBound(a_ToolbarOrders)
+                            a_ToolbarOrders(j) = CLng(a_ToolbarOrders(j))
+                            a_ToolbarIDs(j) = CLng(a_ToolbarIDs(j))
                         Next
-                        T1_Array = Sort(T1_Array, T2_Array)
+                        a_ToolbarIDs = Sort(a_ToolbarIDs, a_ToolbarOrders)
 
-                        For j = 0 To UBound(T1_Array)
-                            n = n + 1
-                            T4_Array = Split(aToolbar(T1_Array(j)), "|||")
+                        For j = 0 To UBound(a_ToolbarIDs)
+                            a_Toolbar = Split(aToolbar(a_ToolbarIDs(j)), "|||")
                             ' The style number is replaced by k so that toolbars still point at
                             ' their renumbered style.
-                            Tmp = k & "|||" & T4_Array(1) & "|||" & T4_Array(2) & "|||" & T4_Array(3)
-                            T4_String = T4_String & "'Toolbar = """ & Tmp & """" & vbCrLf
+                            s_Toolbar = k & "|||" & a_Toolbar(1) & "|||" & a_Toolbar(2) & "|||" & a_Toolbar(3)
+                            s_Toolbars = s_Toolbars & "'Toolbar = """ & s_Toolbar & """" & vbCrLf
                         Next
                     End If
                 End If
             End If
         Next
 
-        Temp = Temp & T1_String & vbCrLf & T4_String & "%" & ">"
+        s_Config = s_Config & s_Styles & vbCrLf & s_Toolbars & "%" & ">"
 
-        WriteFile("../aspx/config.aspx", Temp)
+        WriteFile("../aspx/config.aspx", s_Config)
     End Sub
 
     Public Function Sort(ByVal aryValue, ByVal aryOrder)
-        Dim x, Tmp, TmpValue, TmpOrder, bChanged
+        Dim x, Tmp, bChanged
         ' Sort refers to the same array as aryValue, so the swaps below show in the returned
         ' value.
         Sort = aryValue
@@ -212,13 +210,11 @@ Module mPublic
                 ' order.
                 If aryOrder(x) > aryOrder(x + 1) Then
                     Tmp = aryOrder(x)
-                    TmpOrder = aryOrder(x + 1)
-                    aryOrder(x) = TmpOrder
+                    aryOrder(x) = aryOrder(x + 1)
                     aryOrder(x + 1) = Tmp
-                    TmpValue = aryValue(x)
-                    Tmp = aryValue(x + 1)
-                    aryValue(x) = Tmp
-                    aryValue(x + 1) = TmpValue
+                    Tmp = aryValue(x)
+                    aryValue(x) = aryValue(x + 1)
+                    aryValue(x + 1) = Tmp
                     bChanged = True
                 End If
             Next
@@ -256,7 +252,7 @@ Module mPublic
         Dim Regex_Match As System.Text.RegularExpressions.Match
         getConfigString = ""
         For Each Regex_Match In Regex_Result
-            getConfigString = Regex_Match.Groups(1).Value.ToString()
+            getConfigString = Regex_Match.Groups(1).Value
         Next
 
     End Function
@@ -273,7 +269,7 @@ Module mPublic
         For Each Regex_Match In Regex_Result
             i = i + 1
             ReDim Preserve a_Value(i)
-            a_Value(i) = Regex_Match.Groups(1).Value.ToString()
+            a_Value(i) = Regex_Match.Groups(1).Value
         Next
 
         getConfigArray = a_Value
@@ -281,41 +277,39 @@ Module mPublic
 
     Public Function ReadFile(ByVal s_FileName) As String
         Dim objReader As System.IO.StreamReader = System.IO.File.OpenText(Server.MapPath(s_FileName))
-        Dim line As String
+        Dim s_Text As String
 
-        line = objReader.ReadToEnd
+        s_Text = objReader.ReadToEnd
         objReader.Close()
         objReader = Nothing
 
-        Return line
+        Return s_Text
     End Function
 
     ' A file that can't be written raises its error, so the page stops before it reports success.
     Public Sub WriteFile(ByVal s_FileName, ByVal s_Text)
-        Dim file
-        file = Server.mappath(s_FileName)
-        Using objWriter As System.IO.StreamWriter = System.IO.File.CreateText(file)
+        Using objWriter As System.IO.StreamWriter = System.IO.File.CreateText(Server.MapPath(s_FileName))
             objWriter.Write(s_Text)
         End Using
     End Sub
 
     Public Sub CheckAndUpdateConfig()
 
-        Dim T1_Array, i, j, v_MaxIndex, v_MaxLen, v_Temp
+        Dim a_Style, i, j, v_MaxIndex, v_LastIndex, v_Temp
 
         ' The field count is taken from the first style only, and every style is padded from that
         ' count. With no style left there is nothing to pad.
         If UBound(aStyle) < 1 Then Exit Sub
-        v_MaxLen = UBound(Split(aStyle(1), "|||"))
+        v_LastIndex = UBound(Split(aStyle(1), "|||"))
         v_MaxIndex = 120
 
         ' Padding only runs when the first style's last index is 66 to 119. After padding it is
         ' 120, so a later call leaves the file alone. Example: last index 70 appends fields 71 to
         ' 120, 50 in all; a style padded to 104 earlier gets 105 to 120.
-        If v_MaxLen < 66 OR v_MaxLen >= v_MaxIndex Then Exit Sub 
+        If v_LastIndex < 66 OR v_LastIndex >= v_MaxIndex Then Exit Sub 
         For i = 1 To UBound(aStyle)
             v_Temp = ""
-            For j = v_MaxLen + 1 To v_MaxIndex
+            For j = v_LastIndex + 1 To v_MaxIndex
                 v_Temp = v_Temp & "|||"
                 Select Case j
                 Case 67, 68, 69
@@ -323,10 +317,10 @@ Module mPublic
                 Case 70
                     v_Temp = v_Temp & ""
                 Case 71
-                    T1_Array = Split(aStyle(i), "|||")
+                    a_Style = Split(aStyle(i), "|||")
                     ' Field 71's default path pattern is derived from field 21's value "1", "2" or
                     ' "3"; any other value leaves it empty.
-                    Select Case T1_Array(21)
+                    Select Case a_Style(21)
                     Case "1"
                         v_Temp = v_Temp & "{yyyy}/"
                     Case "2"
